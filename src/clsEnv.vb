@@ -34,7 +34,7 @@ Public Class clsEnv
         ''' <summary>
         ''' A leading "***" marks encrypted text; LicCheck decrypts it before comparing.
         ''' </summary>
-        Public VersionDate2 As String = "***MBsQu62B0ajwX6JrlPpSm1pbmN7u+5Ud"     '　ライセンスキー（暗号化された評価開始日時）
+        Public VersionDate2 As String = "***SpS/ss6latkCA7uG/Y+nSg=="     '　ライセンスキー（暗号化された評価開始日時）
     End Class
     ''' <summary>
     ''' One shared instance: initialize fills it from the file and serialize writes it back, so

@@ -130,7 +130,7 @@ Public Class frmMain
 		Try
 			' Converts label pixels to points at 96 px per inch, with 4 spare lines. Example: 768
 			' px high, 20 lines gives 768*72/(24*96) = 24 pt.
-			Dim FontSize As Integer = lblMessage.Height * 72 / ((Split(lblMessage.Text, vbCrLf).Length + 4) * 96)
+			Dim FontSize As Integer = lblMessage.Height * 72 / ((Split(lblMessage.Text, Environment.NewLine).Length + 4) * 96)
 			lblMessage.Font = New Font("ＭＳ ゴシック", CInt(FontSize))
 		Catch ex As Exception
 		End Try
@@ -289,14 +289,14 @@ Public Class frmMain
 		End If
 		' Pads the CPU section to a fixed line count so the panel height and font size stay
 		' steady.
-		For i = UBound(Split(sbCpu.ToString, vbCrLf)) + 1 To 7
+		For i = UBound(Split(sbCpu.ToString, Environment.NewLine)) + 1 To 7
 			sbCpu.AppendLine("")
 		Next
 		Dim sbWk As New StringBuilder("")
 		sbWk.Append(sbDsk.ToString)
 		sbWk.Append(sbMem.ToString)
 		sbWk.Append(sbCpu.ToString)
-		Dim TmpStr() As String = Split(sbWk.ToString, vbCrLf)
+		Dim TmpStr() As String = Split(sbWk.ToString, Environment.NewLine)
 		Dim strcnt As Integer = 0
 		For i = 0 To UBound(TmpStr)
 			If strcnt < TmpStr(i).Length Then
