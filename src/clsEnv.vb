@@ -75,9 +75,9 @@ Public Class clsEnv
         Dim AppDataPath As String = ""
         Dim buff(1023) As Byte
         Dim fName As String
-        ' The ANSI call fills raw bytes, which are decoded as Shift-JIS below.
+        ' The ANSI call fills raw bytes, which are decoded with the system's ANSI code page below.
         GetEnvironmentVariable("ALLUSERSPROFILE", buff, 1024)
-        AppDataPath = System.Text.Encoding.GetEncoding("SHIFT-JIS").GetString(buff)
+        AppDataPath = System.Text.Encoding.Default.GetString(buff)
         '　余計なデータがセットされる場合があるのでバッファリミットまでで切る
         Dim limit As Integer = AppDataPath.IndexOf(ControlChars.NullChar)
         If (limit >= 0) Then AppDataPath = AppDataPath.Substring(0, limit)
@@ -131,7 +131,7 @@ Public Class clsEnv
         Dim buff(1023) As Byte
         Dim fName As String
         GetEnvironmentVariable("ALLUSERSPROFILE", buff, 1024)
-        AppDataPath = System.Text.Encoding.GetEncoding("SHIFT-JIS").GetString(buff)
+        AppDataPath = System.Text.Encoding.Default.GetString(buff)
         '　余計なデータがセットされる場合があるのでバッファリミットまでで切る
         Dim limit As Integer = AppDataPath.IndexOf(ControlChars.NullChar)
         If (limit >= 0) Then AppDataPath = AppDataPath.Substring(0, limit)

@@ -68,8 +68,8 @@ Public Class frmMain
 				SetWindowLong(MyBase.Handle.ToInt32, GWL_STYLE, WS_CHILD)
 				SetParent(MyBase.Handle.ToInt32, clsMain.PHandle)
 				Me.WindowState = FormWindowState.Normal
-				Me.Left = noKekurou.Left
-				Me.Top = noKekurou.Top
+				Me.Left = 0
+				Me.Top = 0
 				Me.Width = noKekurou.Right - noKekurou.Left
 				Me.Height = noKekurou.Bottom - noKekurou.Top
 			Else

@@ -151,7 +151,7 @@ Public Class SaverTests
         clsMain.PHandle = host.Handle.ToInt32
 
         Dim f As frmMain = ShowSaver()
-        Assert.Equal(host.Bounds, f.Bounds)
+        Assert.Equal(New Rectangle(Point.Empty, host.Size), f.Bounds)
         ' SetParent returns the old parent: the form already sits in the host window.
         Assert.Equal(host.Handle.ToInt32, frmMain.SetParent(f.Handle.ToInt32, host.Handle.ToInt32))
         Raise(f.lblMessage, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
