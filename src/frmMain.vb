@@ -61,8 +61,8 @@ Public Class frmMain
 	Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		Try
 			If clsMain.PHandle <> 0 Then
-				Dim noKekurou As RECT
-				GetWindowRect(clsMain.PHandle, noKekurou)
+				Dim ParentRect As RECT
+				GetWindowRect(clsMain.PHandle, ParentRect)
 				' WS_CHILD must be set before SetParent so the form becomes a child of the preview
 				' window.
 				SetWindowLong(MyBase.Handle.ToInt32, GWL_STYLE, WS_CHILD)
@@ -70,8 +70,8 @@ Public Class frmMain
 				Me.WindowState = FormWindowState.Normal
 				Me.Left = 0
 				Me.Top = 0
-				Me.Width = noKekurou.Right - noKekurou.Left
-				Me.Height = noKekurou.Bottom - noKekurou.Top
+				Me.Width = ParentRect.Right - ParentRect.Left
+				Me.Height = ParentRect.Bottom - ParentRect.Top
 			Else
 				Me.WindowState = FormWindowState.Maximized
 			End If
@@ -131,7 +131,7 @@ Public Class frmMain
 			' Converts label pixels to points at 96 px per inch, with 4 spare lines. Example: 768
 			' px high, 20 lines gives 768*72/(24*96) = 24 pt.
 			Dim FontSize As Integer = lblMessage.Height * 72 / ((Split(lblMessage.Text, Environment.NewLine).Length + 4) * 96)
-			lblMessage.Font = New Font("ＭＳ ゴシック", CInt(FontSize))
+			lblMessage.Font = New Font("ＭＳ ゴシック", FontSize)
 		Catch ex As Exception
 		End Try
 	End Sub
