@@ -3,8 +3,8 @@ Public Class frmEnv
         Try
             ' RGB results have a zero high byte, so OR with &HFF000000 makes them opaque; &HC0C0C0
             ' becomes &HFFC0C0C0.
-            lblDefaultForeColor.BackColor = System.Drawing.Color.FromArgb(CInt(&HFF000000) Or clsEnv.Fields.DefaultForeColor)
-            lblDefaultBackColor.BackColor = System.Drawing.Color.FromArgb(CInt(&HFF000000) Or clsEnv.Fields.DefaultBackColor)
+            lblDefaultForeColor.BackColor = System.Drawing.Color.FromArgb(&HFF000000 Or clsEnv.Fields.DefaultForeColor)
+            lblDefaultBackColor.BackColor = System.Drawing.Color.FromArgb(&HFF000000 Or clsEnv.Fields.DefaultBackColor)
         Catch ex As Exception
         End Try
     End Sub
