@@ -14,7 +14,7 @@ Public Class clsEnv
     '*******************************************************************************
     Public Declare Ansi Function GetEnvironmentVariable Lib "kernel32.dll" Alias "GetEnvironmentVariableA" (ByVal lpName As String, ByVal lpBuffer As Byte(), ByVal nSize As Integer) As Integer
     Public Declare Ansi Function GetPrivateProfileString Lib "kernel32.dll" Alias "GetPrivateProfileStringA" (ByVal lpSectName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As StringBuilder, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    Public Declare Ansi Function SetPrivateProfileString Lib "kernel32.dll" Alias "WritePrivateProfileStringA" (ByVal lpSection As String, ByVal lpKeyName As String, ByVal lpValue As String, ByVal lpFileName As String) As Integer
+    Public Declare Ansi Function WritePrivateProfileString Lib "kernel32.dll" Alias "WritePrivateProfileStringA" (ByVal lpSection As String, ByVal lpKeyName As String, ByVal lpValue As String, ByVal lpFileName As String) As Integer
 
     '*******************************************************************************
     '　環境情報
@@ -94,9 +94,7 @@ Public Class clsEnv
         And OS.Version.Major >= 6) Then
             AppDataPath = AppDataPath + "Application Data\"
         End If
-        ' Repeats FLD_SETTINGS and FIL_SETTINGS as a literal, so renaming either constant needs
-        ' this line changed too.
-        fName = AppDataPath & "RalroLin\BelneZo\BelneZo.ini"
+        fName = AppDataPath & FLD_SETTINGS & "\" & FIL_SETTINGS
 
         Try
             If (System.IO.Directory.Exists(AppDataPath & FLD_SETTINGS) = False) Then
@@ -106,11 +104,11 @@ Public Class clsEnv
             Try
                 ' Each value is written as its string form, so booleans become "True" or "False"
                 ' for CBool to read back.
-                SetPrivateProfileString("SETTINGS", "DefaultForeColor", Fields.DefaultForeColor, fName)
-                SetPrivateProfileString("SETTINGS", "DefaultBackColor", Fields.DefaultBackColor, fName)
-                SetPrivateProfileString("SETTINGS", "EvaFlag", Fields.EvaFlag, fName)
-                SetPrivateProfileString("SETTINGS", "VersionDate", Fields.VersionDate, fName)
-                SetPrivateProfileString("SETTINGS", "VersionDate2", Fields.VersionDate2, fName)
+                WritePrivateProfileString("SETTINGS", "DefaultForeColor", Fields.DefaultForeColor, fName)
+                WritePrivateProfileString("SETTINGS", "DefaultBackColor", Fields.DefaultBackColor, fName)
+                WritePrivateProfileString("SETTINGS", "EvaFlag", Fields.EvaFlag, fName)
+                WritePrivateProfileString("SETTINGS", "VersionDate", Fields.VersionDate, fName)
+                WritePrivateProfileString("SETTINGS", "VersionDate2", Fields.VersionDate2, fName)
             Catch ex As Exception
                 ErrMsg = "環境設定ファイル(" & fName & ")の書き込みに失敗しました。"
                 Throw New Exception(ErrMsg, ex)
@@ -145,7 +143,7 @@ Public Class clsEnv
         And OS.Version.Major >= 6) Then
             AppDataPath = AppDataPath + "Application Data\"
         End If
-        fName = AppDataPath & "RalroLin\BelneZo\BelneZo.ini"
+        fName = AppDataPath & FLD_SETTINGS & "\" & FIL_SETTINGS
 
         Try
             If (System.IO.Directory.Exists(AppDataPath & FLD_SETTINGS) = False) Then
